@@ -185,6 +185,13 @@ Module GenerujDokumenty
                 Dim Kolekcja_Dokumentow As CDNHlmn.DokumentyHaMag
                 Dim Element As CDNHlmn.ElementHaMagClass
                 Try
+                    ' Each data line gets its own document and element, created below, and the
+                    ' session is saved after it.
+                    While True
+                        OneTekst = Fil.ReadLine
+                        If IsNothing(OneTekst) Then
+                            Exit While
+                        End If
 
                     Kolekcja_Dokumentow = Sesja.CreateObject("CDN.DokumentyHaMag")
 
@@ -221,13 +228,6 @@ Module GenerujDokumenty
                     CechyWynik = CechyDlaElementu.addnew()
 
 
-                    ' Every data line writes into the same document and element that were created
-                    ' above. After each line the session is saved.
-                    While True
-                        OneTekst = Fil.ReadLine
-                        If IsNothing(OneTekst) Then
-                            Exit While
-                        End If
                         ' Quotes are not treated specially, so a separator inside a value splits
                         ' that value.
                         Pol = OneTekst.Split(Separator)
@@ -238,8 +238,7 @@ Module GenerujDokumenty
                         ' of that file is skipped.
                         For i = 0 To PolWiel.Length - 1
                             If Not PolWiel(i).ToUpper = "POMIN" Then
-                                ' Empty cells leave the current value unchanged, whether it came
-                                ' from a default or an earlier line.
+                                ' Empty cells leave the default value unchanged.
                                 If Not Pol(i).Trim = "" Then
 
                                     Select Case PolWiel(i).Trim.ToUpper
@@ -449,6 +448,12 @@ PodmienEndImportu:
                 Dim Kolekcja_Dokumentow As CDNHlmn.DokumentyHaMag
                 Dim Element As CDNHlmn.ElementHaMagClass
                 Try
+                    ' As in the purchase import, each data line gets its own document and element.
+                    While True
+                        OneTekst = Fil.ReadLine
+                        If IsNothing(OneTekst) Then
+                            Exit While
+                        End If
 
                     Kolekcja_Dokumentow = Sesja.CreateObject("CDN.DokumentyHaMag")
 
@@ -468,13 +473,6 @@ PodmienEndImportu:
                     Element.Ilosc = CDbl(JK_Rejestry.Rejestr_Odczytaj("Domyślna ilość dla sprzedaży", False).ToString.Replace(".", ","))
                     Element.JM = JK_Rejestry.Rejestr_Odczytaj("Domyślna JM dla sprzedaży", False).ToString.Trim
 
-                    ' As in the purchase import, each data line updates the one document and
-                    ' element and then saves the session.
-                    While True
-                        OneTekst = Fil.ReadLine
-                        If IsNothing(OneTekst) Then
-                            Exit While
-                        End If
                         Pol = OneTekst.Split(Separator)
 
                         PolWiel = WierszMapowania.Split(",")
