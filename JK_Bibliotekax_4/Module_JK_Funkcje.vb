@@ -1,5 +1,3 @@
-Imports System.Text
-
 Public Module Module_JK_Funkcje
 
     ''' <summary>

@@ -1,6 +1,3 @@
-Imports System.Security.Cryptography
-Imports System.Text
-
 ''' <summary>
 ''' The licence check: the registry value "Licencja" must be a signature of this computer's name
 ''' under the maker's public key below. Without it the program is the demo.

@@ -1,5 +1,3 @@
-Imports JK_Bibliotekax_4
-
 ''' <summary>
 ''' Starts the program's main window (its default instance) on fresh settings whose folders lie in
 ''' a new temporary folder, and reads what a run left there.

@@ -1,5 +1,3 @@
-Imports JK_Bibliotekax_4
-
 Public Class Testy_Okna
 
     <Fact>

@@ -1,8 +1,5 @@
 ' Stand-in for Optima's COM API, namespace CDNBase: Optima is a host program that is not to be had
 ' here. Only the members that GenerujDokumenty.vb calls; Save writes the documents to a text file.
-Imports System.Globalization
-Imports System.IO
-
 Namespace CDNBase
 
     Public Class Application
