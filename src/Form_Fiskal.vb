@@ -65,6 +65,8 @@ Public Class Form_Fiskal
         Else
             TSB_I_FS.Enabled = True
             TSB_I_FZ.Enabled = True
+            ' Timer3 starts its full interval again, so the countdown does too.
+            __czas = CLng(Timer3.Interval / 1000)
         End If
         TSL_Status.Text = "Status " & IIf(TSB_C.Checked = True, " - czuwanie ", " - czuwanie wstrzymane")
     End Sub

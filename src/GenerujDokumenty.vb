@@ -193,39 +193,39 @@ Module GenerujDokumenty
                             Exit While
                         End If
 
-                    Kolekcja_Dokumentow = Sesja.CreateObject("CDN.DokumentyHaMag")
+                        Kolekcja_Dokumentow = Sesja.CreateObject("CDN.DokumentyHaMag")
 
-                    Dokument_Haulm = Kolekcja_Dokumentow.AddNew
+                        Dokument_Haulm = Kolekcja_Dokumentow.AddNew
 
-                    ' These fixed values are defaults. A mapped TrN_Rodzaj or TrN_TypDokumentu
-                    ' column overrides them.
-                    Dokument_Haulm.Rodzaj = 301000
-                    Dokument_Haulm.TypDokumentu = 301
-                    ' Only "NIE", ignoring case and surrounding spaces, gives 0. Anything else,
-                    ' including an empty setting, gives 1.
-                    Dokument_Haulm.Bufor = IIf(JK_Rejestry.Rejestr_Odczytaj("FS/FZ do bufora", False).ToString.Trim.ToUpper = "NIE", 0, 1)
-                    ' The default contractor and payer codes are upper-cased before lookup. A
-                    ' mapped TrN_PodID column replaces the contractor.
-                    Dokument_Haulm.Podmiot =
-                        Sesja.CreateObject("CDN.Kontrahenci").Item("Knt_Kod = '" & _Sql_Tekst(JK_Rejestry.Rejestr_Odczytaj("Domyślny Kontrahent dla zakupu", False).ToString.Trim.ToUpper) & "'")
+                        ' These fixed values are defaults. A mapped TrN_Rodzaj or TrN_TypDokumentu
+                        ' column overrides them.
+                        Dokument_Haulm.Rodzaj = 301000
+                        Dokument_Haulm.TypDokumentu = 301
+                        ' Only "NIE", ignoring case and surrounding spaces, gives 0. Anything else,
+                        ' including an empty setting, gives 1.
+                        Dokument_Haulm.Bufor = IIf(JK_Rejestry.Rejestr_Odczytaj("FS/FZ do bufora", False).ToString.Trim.ToUpper = "NIE", 0, 1)
+                        ' The default contractor and payer codes are upper-cased before lookup. A
+                        ' mapped TrN_PodID column replaces the contractor.
+                        Dokument_Haulm.Podmiot =
+                            Sesja.CreateObject("CDN.Kontrahenci").Item("Knt_Kod = '" & _Sql_Tekst(JK_Rejestry.Rejestr_Odczytaj("Domyślny Kontrahent dla zakupu", False).ToString.Trim.ToUpper) & "'")
 
-                    Dokument_Haulm.Platnik =
-                        Sesja.CreateObject("CDN.Kontrahenci").Item("Knt_Kod = '" & _Sql_Tekst(JK_Rejestry.Rejestr_Odczytaj("Domyślny Płatnik dla zakupu", False).ToString.Trim.ToUpper) & "'")
+                        Dokument_Haulm.Platnik =
+                            Sesja.CreateObject("CDN.Kontrahenci").Item("Knt_Kod = '" & _Sql_Tekst(JK_Rejestry.Rejestr_Odczytaj("Domyślny Płatnik dla zakupu", False).ToString.Trim.ToUpper) & "'")
 
 
-                    ' The single element is filled from the settings first, so mapped TrE_ columns
-                    ' only override these defaults. A non-numeric default quantity makes CDbl
-                    ' throw and the whole file is logged as an error.
-                    Element = Dokument_Haulm.Elementy.AddNew
-                    Element.TowarKod = JK_Rejestry.Rejestr_Odczytaj("Domyślna pozycja cennika dla zakupu", False).ToString.Trim
-                    Element.Ilosc = CDbl(JK_Rejestry.Rejestr_Odczytaj("Domyślna ilość dla zakupu", False).ToString.Replace(".", ","))
-                    Element.JM = JK_Rejestry.Rejestr_Odczytaj("Domyślna JM dla zakupu", False).ToString.Trim
+                        ' The single element is filled from the settings first, so mapped TrE_ columns
+                        ' only override these defaults. A non-numeric default quantity makes CDbl
+                        ' throw and the whole file is logged as an error.
+                        Element = Dokument_Haulm.Elementy.AddNew
+                        Element.TowarKod = JK_Rejestry.Rejestr_Odczytaj("Domyślna pozycja cennika dla zakupu", False).ToString.Trim
+                        Element.Ilosc = CDbl(JK_Rejestry.Rejestr_Odczytaj("Domyślna ilość dla zakupu", False).ToString.Replace(".", ","))
+                        Element.JM = JK_Rejestry.Rejestr_Odczytaj("Domyślna JM dla zakupu", False).ToString.Trim
 
-                    Dim CechyDlaElementu As Object
-                    ' Only the purchase import adds a delivery-feature entry to the element.
-                    CechyDlaElementu = Element.CechyDlaDostawy
-                    Dim CechyWynik As Object
-                    CechyWynik = CechyDlaElementu.addnew()
+                        Dim CechyDlaElementu As Object
+                        ' Only the purchase import adds a delivery-feature entry to the element.
+                        CechyDlaElementu = Element.CechyDlaDostawy
+                        Dim CechyWynik As Object
+                        CechyWynik = CechyDlaElementu.addnew()
 
 
                         ' Quotes are not treated specially, so a separator inside a value splits
@@ -306,9 +306,9 @@ Module GenerujDokumenty
                                             Dim _Kategoria As CDNHeal.Kategoria = Nothing
                                             Try
                                                 Try
-                                                    _Kategoria = Sesja.CreateObject("CDN.Kategorie", " UPPER(Kat_KodOgolny) = '" & _Sql_Tekst(Pol(i).Trim) & "'")
+                                                    _Kategoria = Sesja.CreateObject("CDN.Kategorie", " UPPER(Kat_KodOgolny) = '" & _Sql_Tekst(Pol(i).Trim.ToUpper) & "'")
                                                 Catch ex As Exception
-                                                    _Kategoria = Sesja.CreateObject("CDN.Kategorie", " UPPER(Kat_KodSzczegol) = '" & _Sql_Tekst(Pol(i).Trim) & "'")
+                                                    _Kategoria = Sesja.CreateObject("CDN.Kategorie", " UPPER(Kat_KodSzczegol) = '" & _Sql_Tekst(Pol(i).Trim.ToUpper) & "'")
                                                 End Try
                                             Catch ex As Exception
                                                 _writeFileLOG("Błąd! Nie znalazłem kategorii : " & Pol(i).Trim & vbCrLf & vbCrLf & ex.Message)
@@ -352,8 +352,10 @@ Module GenerujDokumenty
                     End While
                 Catch ex As Exception
                     ' Only the message is logged. The file is still copied to the archive and
-                    ' deleted below.
+                    ' deleted below. A new session drops the document of the failed line, so a
+                    ' later save does not write it.
                     _writeFileLOG("Błąd!: " & ex.Message)
+                    Sesja = Login.CreateSession
                 End Try
             Else
                 _writeFileLOG("Błąd!: Zła struktura pliku!")
@@ -455,23 +457,23 @@ PodmienEndImportu:
                             Exit While
                         End If
 
-                    Kolekcja_Dokumentow = Sesja.CreateObject("CDN.DokumentyHaMag")
+                        Kolekcja_Dokumentow = Sesja.CreateObject("CDN.DokumentyHaMag")
 
-                    Dokument_Haulm = Kolekcja_Dokumentow.AddNew
+                        Dokument_Haulm = Kolekcja_Dokumentow.AddNew
 
-                    Dokument_Haulm.Rodzaj = 302000
-                    Dokument_Haulm.TypDokumentu = 302
-                    Dokument_Haulm.Bufor = IIf(JK_Rejestry.Rejestr_Odczytaj("FS/FZ do bufora", False).ToString.Trim.ToUpper = "NIE", 0, 1)
-                    Dokument_Haulm.Podmiot =
-                        Sesja.CreateObject("CDN.Kontrahenci").Item("Knt_Kod = '" & _Sql_Tekst(JK_Rejestry.Rejestr_Odczytaj("Domyślny Kontrahent dla sprzedaży", False).ToString.Trim.ToUpper) & "'")
-                    Dokument_Haulm.Platnik =
-                        Sesja.CreateObject("CDN.Kontrahenci").Item("Knt_Kod = '" & _Sql_Tekst(JK_Rejestry.Rejestr_Odczytaj("Domyślny Płatnik dla sprzedaży", False).ToString.Trim.ToUpper) & "'")
+                        Dokument_Haulm.Rodzaj = 302000
+                        Dokument_Haulm.TypDokumentu = 302
+                        Dokument_Haulm.Bufor = IIf(JK_Rejestry.Rejestr_Odczytaj("FS/FZ do bufora", False).ToString.Trim.ToUpper = "NIE", 0, 1)
+                        Dokument_Haulm.Podmiot =
+                            Sesja.CreateObject("CDN.Kontrahenci").Item("Knt_Kod = '" & _Sql_Tekst(JK_Rejestry.Rejestr_Odczytaj("Domyślny Kontrahent dla sprzedaży", False).ToString.Trim.ToUpper) & "'")
+                        Dokument_Haulm.Platnik =
+                            Sesja.CreateObject("CDN.Kontrahenci").Item("Knt_Kod = '" & _Sql_Tekst(JK_Rejestry.Rejestr_Odczytaj("Domyślny Płatnik dla sprzedaży", False).ToString.Trim.ToUpper) & "'")
 
 
-                    Element = Dokument_Haulm.Elementy.AddNew
-                    Element.TowarKod = JK_Rejestry.Rejestr_Odczytaj("Domyślna pozycja cennika dla sprzedaży", False).ToString.Trim
-                    Element.Ilosc = CDbl(JK_Rejestry.Rejestr_Odczytaj("Domyślna ilość dla sprzedaży", False).ToString.Replace(".", ","))
-                    Element.JM = JK_Rejestry.Rejestr_Odczytaj("Domyślna JM dla sprzedaży", False).ToString.Trim
+                        Element = Dokument_Haulm.Elementy.AddNew
+                        Element.TowarKod = JK_Rejestry.Rejestr_Odczytaj("Domyślna pozycja cennika dla sprzedaży", False).ToString.Trim
+                        Element.Ilosc = CDbl(JK_Rejestry.Rejestr_Odczytaj("Domyślna ilość dla sprzedaży", False).ToString.Replace(".", ","))
+                        Element.JM = JK_Rejestry.Rejestr_Odczytaj("Domyślna JM dla sprzedaży", False).ToString.Trim
 
                         Pol = OneTekst.Split(Separator)
 
@@ -540,9 +542,9 @@ PodmienEndImportu:
                                             Dim _Kategoria As CDNHeal.Kategoria = Nothing
                                             Try
                                                 Try
-                                                    _Kategoria = Sesja.CreateObject("CDN.Kategorie", " UPPER(Kat_KodOgolny) = '" & _Sql_Tekst(Pol(i).Trim) & "'")
+                                                    _Kategoria = Sesja.CreateObject("CDN.Kategorie", " UPPER(Kat_KodOgolny) = '" & _Sql_Tekst(Pol(i).Trim.ToUpper) & "'")
                                                 Catch ex As Exception
-                                                    _Kategoria = Sesja.CreateObject("CDN.Kategorie", " UPPER(Kat_KodSzczegol) = '" & _Sql_Tekst(Pol(i).Trim) & "'")
+                                                    _Kategoria = Sesja.CreateObject("CDN.Kategorie", " UPPER(Kat_KodSzczegol) = '" & _Sql_Tekst(Pol(i).Trim.ToUpper) & "'")
                                                 End Try
                                             Catch ex As Exception
                                                 _writeFileLOG("Błąd! Nie znalazłem kategorii : " & Pol(i).Trim & vbCrLf & vbCrLf & ex.Message)
@@ -583,6 +585,7 @@ PodmienEndImportu:
                     End While
                 Catch ex As Exception
                     _writeFileLOG("Błąd!: " & ex.Message)
+                    Sesja = Login.CreateSession
                 End Try
             Else
                 _writeFileLOG("Błąd!: Zła struktura pliku!")

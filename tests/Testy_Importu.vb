@@ -127,10 +127,13 @@ Public Class Testy_Importu
         Assert.Contains("Błąd logowania do Optimy!", Log())
         Assert.Equal({"krotki.csv"}, Pliki("zakup"))
 
+        ' The failed line's document is not written by the sales import's save in the same run.
         JK_Bibliotekax_4.JK_Rejestry.Rejestr_Zapisz("Nakladka_Operator", "ADMIN", False)
+        Plik("sprzedaz", "s.csv", FS_A)
+        _Forma.TSB_I_FS.Checked = True
         _Forma.TSB_Wykonaj.PerformClick()
         Assert.Contains("Błąd!: ", Log())
-        Assert.Empty(Dokumenty)
+        Assert.Equal({"FS/1"}, Dokumenty.Select(Function(d) d.Substring(0, 4)))
         Assert.Equal({"krotki.csv"}, Pliki("zakup_wczytane"))
     End Sub
 
