@@ -48,7 +48,7 @@ Module GenerujDokumenty
             Dim _Password As String = JK_Bibliotekax_4.Module_JK_Funkcje.JK_Kr(JK_Rejestry.Rejestr_Odczytaj("Nakladka_Haslo", False), False, "")
             ' The "CDN_" prefix is removed from the stored database name before login. For
             ' example, "CDN_Firma" becomes "Firma".
-            Dim _serwerSql As String = Replace(JK_Rejestry.Rejestr_Odczytaj("Serwer_Baza", False), "CDN_", "")
+            Dim _Firma As String = Replace(JK_Rejestry.Rejestr_Odczytaj("Serwer_Baza", False), "CDN_", "")
 
             Application = New CDNBase.Application
             ' The process working directory is switched to the Optima folder before LockApp and
@@ -58,7 +58,7 @@ Module GenerujDokumenty
                 My.Computer.FileSystem.CurrentDirectory = _Kat_Opt
 
                 Application.LockApp(513, 5000)
-                Login = Application.Login(_Operator, _Password, _serwerSql)
+                Login = Application.Login(_Operator, _Password, _Firma)
                 Sesja = Login.CreateSession
                 LogowanieAutomatyczne = True
             Else
@@ -181,7 +181,7 @@ Module GenerujDokumenty
             OneTekst = Fil.ReadLine
 
             If Not IsNothing(OneTekst) Then
-                Dim Dokument_Haulm As CDNHlmn.DokumentHaMag
+                Dim Dokument_HaMag As CDNHlmn.DokumentHaMag
                 Dim Kolekcja_Dokumentow As CDNHlmn.DokumentyHaMag
                 Dim Element As CDNHlmn.ElementHaMagClass
                 Try
@@ -195,28 +195,28 @@ Module GenerujDokumenty
 
                         Kolekcja_Dokumentow = Sesja.CreateObject("CDN.DokumentyHaMag")
 
-                        Dokument_Haulm = Kolekcja_Dokumentow.AddNew
+                        Dokument_HaMag = Kolekcja_Dokumentow.AddNew
 
                         ' These fixed values are defaults. A mapped TrN_Rodzaj or TrN_TypDokumentu
                         ' column overrides them.
-                        Dokument_Haulm.Rodzaj = 301000
-                        Dokument_Haulm.TypDokumentu = 301
+                        Dokument_HaMag.Rodzaj = 301000
+                        Dokument_HaMag.TypDokumentu = 301
                         ' Only "NIE", ignoring case and surrounding spaces, gives 0. Anything else,
                         ' including an empty setting, gives 1.
-                        Dokument_Haulm.Bufor = IIf(JK_Rejestry.Rejestr_Odczytaj("FS/FZ do bufora", False).ToString.Trim.ToUpper = "NIE", 0, 1)
+                        Dokument_HaMag.Bufor = IIf(JK_Rejestry.Rejestr_Odczytaj("FS/FZ do bufora", False).ToString.Trim.ToUpper = "NIE", 0, 1)
                         ' The default contractor and payer codes are upper-cased before lookup. A
                         ' mapped TrN_PodID column replaces the contractor.
-                        Dokument_Haulm.Podmiot =
+                        Dokument_HaMag.Podmiot =
                             Sesja.CreateObject("CDN.Kontrahenci").Item("Knt_Kod = '" & _Sql_Tekst(JK_Rejestry.Rejestr_Odczytaj("Domyślny Kontrahent dla zakupu", False).ToString.Trim.ToUpper) & "'")
 
-                        Dokument_Haulm.Platnik =
+                        Dokument_HaMag.Platnik =
                             Sesja.CreateObject("CDN.Kontrahenci").Item("Knt_Kod = '" & _Sql_Tekst(JK_Rejestry.Rejestr_Odczytaj("Domyślny Płatnik dla zakupu", False).ToString.Trim.ToUpper) & "'")
 
 
                         ' The single element is filled from the settings first, so mapped TrE_ columns
                         ' only override these defaults. A non-numeric default quantity makes CDbl
                         ' throw and the whole file is logged as an error.
-                        Element = Dokument_Haulm.Elementy.AddNew
+                        Element = Dokument_HaMag.Elementy.AddNew
                         Element.TowarKod = JK_Rejestry.Rejestr_Odczytaj("Domyślna pozycja cennika dla zakupu", False).ToString.Trim
                         Element.Ilosc = CDbl(JK_Rejestry.Rejestr_Odczytaj("Domyślna ilość dla zakupu", False).ToString.Replace(".", ","))
                         Element.JM = JK_Rejestry.Rejestr_Odczytaj("Domyślna JM dla zakupu", False).ToString.Trim
@@ -243,60 +243,60 @@ Module GenerujDokumenty
 
                                     Select Case PolWiel(i).Trim.ToUpper
                                         Case "TrN_DataOpe".Trim.ToUpper
-                                            Dokument_Haulm.DataSprzedazy = Pol(i).Trim
+                                            Dokument_HaMag.DataSprzedazy = Pol(i).Trim
                                         Case "TrN_DataDok".Trim.ToUpper
-                                            Dokument_Haulm.DataDok = Pol(i).Trim
+                                            Dokument_HaMag.DataDok = Pol(i).Trim
                                         Case "TrN_DATAWYS".Trim.ToUpper
-                                            Dokument_Haulm.DataWys = Pol(i).Trim
+                                            Dokument_HaMag.DataWys = Pol(i).Trim
                                         Case "TrN_Termin".Trim.ToUpper
-                                            Dokument_Haulm.Termin = Pol(i).Trim
+                                            Dokument_HaMag.Termin = Pol(i).Trim
 
                                         Case "PodID ".Trim.ToUpper
-                                            Dokument_Haulm.PodID = Pol(i).Trim
+                                            Dokument_HaMag.PodID = Pol(i).Trim
 
                                         Case "TrN_Rodzaj".Trim.ToUpper
-                                            Dokument_Haulm.Rodzaj = Pol(i).Trim
+                                            Dokument_HaMag.Rodzaj = Pol(i).Trim
 
 
                                         Case "TrN_TypDokumentu".Trim.ToUpper
-                                            Dokument_Haulm.TypDokumentu = Pol(i).Trim
+                                            Dokument_HaMag.TypDokumentu = Pol(i).Trim
 
                                         Case "TrN_Bufor".Trim.ToUpper
-                                            Dokument_Haulm.Bufor = Pol(i).Trim
+                                            Dokument_HaMag.Bufor = Pol(i).Trim
                                         Case "TrN_TypNB".Trim.ToUpper
-                                            Dokument_Haulm.TypNB = Pol(i).Trim
+                                            Dokument_HaMag.TypNB = Pol(i).Trim
                                         Case "TrN_FPlId".Trim.ToUpper
-                                            Dokument_Haulm.FormaPlatnosci =
+                                            Dokument_HaMag.FormaPlatnosci =
                                                 Sesja.CreateObject("CDN.FormyPlatnosci").Item("FPl_Nazwa = '" & _Sql_Tekst(Pol(i).Trim) & "'")
                                         Case "TrN_Termin".Trim.ToUpper
-                                            Dokument_Haulm.Termin = Pol(i).Trim
+                                            Dokument_HaMag.Termin = Pol(i).Trim
 
 
                                         Case "TrN_PodID".Trim.ToUpper
-                                            Dokument_Haulm.Podmiot =
+                                            Dokument_HaMag.Podmiot =
                                                 Sesja.CreateObject("CDN.Kontrahenci").Item("KnT_Kod = '" & _Sql_Tekst(Pol(i).Trim) & "'")
                                         Case "TrN_OdbID".Trim.ToUpper
-                                            Dokument_Haulm.Odbiorca = Sesja.CreateObject("CDN.Kontrahenci").Item("KnT_Kod = '" & _Sql_Tekst(Pol(i).Trim) & "'")
+                                            Dokument_HaMag.Odbiorca = Sesja.CreateObject("CDN.Kontrahenci").Item("KnT_Kod = '" & _Sql_Tekst(Pol(i).Trim) & "'")
 
                                         Case "TRN_PODULICA".Trim.ToUpper
-                                            Dokument_Haulm.PodAdres.Ulica = Pol(i).Trim
+                                            Dokument_HaMag.PodAdres.Ulica = Pol(i).Trim
                                         Case "TRN_PODMIASTO".Trim.ToUpper
-                                            Dokument_Haulm.PodAdres.Miasto = Pol(i).Trim
+                                            Dokument_HaMag.PodAdres.Miasto = Pol(i).Trim
                                         Case "TRN_PODKODPOCZTOWY".Trim.ToUpper
-                                            Dokument_Haulm.PodAdres.KodPocztowy = Pol(i).Trim
+                                            Dokument_HaMag.PodAdres.KodPocztowy = Pol(i).Trim
                                         Case "TRN_PODNIPKRAJ".Trim.ToUpper
-                                            Dokument_Haulm.PodNipKraj = Pol(i).Trim
+                                            Dokument_HaMag.PodNipKraj = Pol(i).Trim
                                         Case "TrN_PODNIPE".Trim.ToUpper
-                                            Dokument_Haulm.PodNipE = Pol(i).Trim
+                                            Dokument_HaMag.PodNipE = Pol(i).Trim
                                         Case "TrN_PODNAZWA1".Trim.ToUpper
-                                            Dokument_Haulm.PodNazwa1 = Pol(i).Trim
+                                            Dokument_HaMag.PodNazwa1 = Pol(i).Trim
 
                                         Case "TrN_MagZrdId".Trim.ToUpper
                                             Dim _Mag_Zrodlowy As CDNHlmn.MagazynClass = Sesja.CreateObject("CDN.Magazyny").Item("Mag_Symbol = '" & _Sql_Tekst(Pol(i).Trim) & "'")
-                                            Dokument_Haulm.MagazynZrodlowyID = _Mag_Zrodlowy.ID
+                                            Dokument_HaMag.MagazynZrodlowyID = _Mag_Zrodlowy.ID
 
                                         Case "TrN_Waluta".Trim.ToUpper
-                                            Dokument_Haulm.WalutaSymbol = Pol(i).Trim
+                                            Dokument_HaMag.WalutaSymbol = Pol(i).Trim
 
                                         ' The general code is tried first. The detailed code is
                                         ' tried only if that lookup throws. If both fail, the
@@ -315,12 +315,12 @@ Module GenerujDokumenty
                                                 PlikOK = False
                                             End Try
                                             If Not IsNothing(_Kategoria) Then
-                                                Dokument_Haulm.Kategoria = _Kategoria
+                                                Dokument_HaMag.Kategoria = _Kategoria
                                             End If
 
-                                        Case "TRN_KATEGORIA".Trim.ToUpper : Dokument_Haulm.KategoriaOpis = Pol(i).Trim
-                                        Case "TRN_NUMEROBCY".Trim.ToUpper : Dokument_Haulm.NumerObcy = Pol(i).Trim
-                                        Case "TRN_OPIS".Trim.ToUpper : Dokument_Haulm.Uwagi = Pol(i).Trim
+                                        Case "TRN_KATEGORIA".Trim.ToUpper : Dokument_HaMag.KategoriaOpis = Pol(i).Trim
+                                        Case "TRN_NUMEROBCY".Trim.ToUpper : Dokument_HaMag.NumerObcy = Pol(i).Trim
+                                        Case "TRN_OPIS".Trim.ToUpper : Dokument_HaMag.Uwagi = Pol(i).Trim
 
                                         Case Else
 
@@ -348,7 +348,7 @@ Module GenerujDokumenty
                             End If
                         Next
                         Sesja.Save()
-                        _writeFileLOG("Dodano dokument: " & Dokument_Haulm.NumerPelny)
+                        _writeFileLOG("Dodano dokument: " & Dokument_HaMag.NumerPelny)
                     End While
                 Catch ex As Exception
                     ' Only the message is logged. The file is still copied to the archive and
@@ -446,7 +446,7 @@ PodmienEndImportu:
             Dim PolWiel() As String
             OneTekst = Fil.ReadLine
             If Not IsNothing(OneTekst) Then
-                Dim Dokument_Haulm As CDNHlmn.DokumentHaMag
+                Dim Dokument_HaMag As CDNHlmn.DokumentHaMag
                 Dim Kolekcja_Dokumentow As CDNHlmn.DokumentyHaMag
                 Dim Element As CDNHlmn.ElementHaMagClass
                 Try
@@ -459,18 +459,18 @@ PodmienEndImportu:
 
                         Kolekcja_Dokumentow = Sesja.CreateObject("CDN.DokumentyHaMag")
 
-                        Dokument_Haulm = Kolekcja_Dokumentow.AddNew
+                        Dokument_HaMag = Kolekcja_Dokumentow.AddNew
 
-                        Dokument_Haulm.Rodzaj = 302000
-                        Dokument_Haulm.TypDokumentu = 302
-                        Dokument_Haulm.Bufor = IIf(JK_Rejestry.Rejestr_Odczytaj("FS/FZ do bufora", False).ToString.Trim.ToUpper = "NIE", 0, 1)
-                        Dokument_Haulm.Podmiot =
+                        Dokument_HaMag.Rodzaj = 302000
+                        Dokument_HaMag.TypDokumentu = 302
+                        Dokument_HaMag.Bufor = IIf(JK_Rejestry.Rejestr_Odczytaj("FS/FZ do bufora", False).ToString.Trim.ToUpper = "NIE", 0, 1)
+                        Dokument_HaMag.Podmiot =
                             Sesja.CreateObject("CDN.Kontrahenci").Item("Knt_Kod = '" & _Sql_Tekst(JK_Rejestry.Rejestr_Odczytaj("Domyślny Kontrahent dla sprzedaży", False).ToString.Trim.ToUpper) & "'")
-                        Dokument_Haulm.Platnik =
+                        Dokument_HaMag.Platnik =
                             Sesja.CreateObject("CDN.Kontrahenci").Item("Knt_Kod = '" & _Sql_Tekst(JK_Rejestry.Rejestr_Odczytaj("Domyślny Płatnik dla sprzedaży", False).ToString.Trim.ToUpper) & "'")
 
 
-                        Element = Dokument_Haulm.Elementy.AddNew
+                        Element = Dokument_HaMag.Elementy.AddNew
                         Element.TowarKod = JK_Rejestry.Rejestr_Odczytaj("Domyślna pozycja cennika dla sprzedaży", False).ToString.Trim
                         Element.Ilosc = CDbl(JK_Rejestry.Rejestr_Odczytaj("Domyślna ilość dla sprzedaży", False).ToString.Replace(".", ","))
                         Element.JM = JK_Rejestry.Rejestr_Odczytaj("Domyślna JM dla sprzedaży", False).ToString.Trim
@@ -484,59 +484,59 @@ PodmienEndImportu:
 
                                     Select Case PolWiel(i).Trim.ToUpper
                                         Case "TrN_DataOpe".Trim.ToUpper
-                                            Dokument_Haulm.DataSprzedazy = Pol(i).Trim
+                                            Dokument_HaMag.DataSprzedazy = Pol(i).Trim
                                         Case "TrN_DataDok".Trim.ToUpper
-                                            Dokument_Haulm.DataDok = Pol(i).Trim
+                                            Dokument_HaMag.DataDok = Pol(i).Trim
                                         Case "TrN_DATAWYS".Trim.ToUpper
-                                            Dokument_Haulm.DataWys = Pol(i).Trim
+                                            Dokument_HaMag.DataWys = Pol(i).Trim
                                         Case "TrN_Termin".Trim.ToUpper
-                                            Dokument_Haulm.Termin = Pol(i).Trim
+                                            Dokument_HaMag.Termin = Pol(i).Trim
 
                                         Case "PodID ".Trim.ToUpper
-                                            Dokument_Haulm.PodID = Pol(i).Trim
+                                            Dokument_HaMag.PodID = Pol(i).Trim
 
                                         Case "TrN_Rodzaj".Trim.ToUpper
-                                            Dokument_Haulm.Rodzaj = Pol(i).Trim
+                                            Dokument_HaMag.Rodzaj = Pol(i).Trim
 
                                         Case "TrN_TypDokumentu".Trim.ToUpper
-                                            Dokument_Haulm.TypDokumentu = Pol(i).Trim
+                                            Dokument_HaMag.TypDokumentu = Pol(i).Trim
 
                                         Case "TrN_Bufor".Trim.ToUpper
-                                            Dokument_Haulm.Bufor = Pol(i).Trim
+                                            Dokument_HaMag.Bufor = Pol(i).Trim
                                         Case "TrN_TypNB".Trim.ToUpper
-                                            Dokument_Haulm.TypNB = Pol(i).Trim
+                                            Dokument_HaMag.TypNB = Pol(i).Trim
                                         Case "TrN_FPlId".Trim.ToUpper
-                                            Dokument_Haulm.FormaPlatnosci =
+                                            Dokument_HaMag.FormaPlatnosci =
                                                 Sesja.CreateObject("CDN.FormyPlatnosci").Item("FPl_Nazwa = '" & _Sql_Tekst(Pol(i).Trim) & "'")
                                         Case "TrN_Termin".Trim.ToUpper
-                                            Dokument_Haulm.Termin = Pol(i).Trim
+                                            Dokument_HaMag.Termin = Pol(i).Trim
 
 
                                         Case "TrN_PodID".Trim.ToUpper
-                                            Dokument_Haulm.Podmiot =
+                                            Dokument_HaMag.Podmiot =
                                                 Sesja.CreateObject("CDN.Kontrahenci").Item("KnT_Kod = '" & _Sql_Tekst(Pol(i).Trim) & "'")
                                         Case "TrN_OdbID".Trim.ToUpper
-                                            Dokument_Haulm.Odbiorca = Sesja.CreateObject("CDN.Kontrahenci").Item("KnT_Kod = '" & _Sql_Tekst(Pol(i).Trim) & "'")
+                                            Dokument_HaMag.Odbiorca = Sesja.CreateObject("CDN.Kontrahenci").Item("KnT_Kod = '" & _Sql_Tekst(Pol(i).Trim) & "'")
 
                                         Case "TRN_PODULICA".Trim.ToUpper
-                                            Dokument_Haulm.PodAdres.Ulica = Pol(i).Trim
+                                            Dokument_HaMag.PodAdres.Ulica = Pol(i).Trim
                                         Case "TRN_PODMIASTO".Trim.ToUpper
-                                            Dokument_Haulm.PodAdres.Miasto = Pol(i).Trim
+                                            Dokument_HaMag.PodAdres.Miasto = Pol(i).Trim
                                         Case "TRN_PODKODPOCZTOWY".Trim.ToUpper
-                                            Dokument_Haulm.PodAdres.KodPocztowy = Pol(i).Trim
+                                            Dokument_HaMag.PodAdres.KodPocztowy = Pol(i).Trim
                                         Case "TRN_PODNIPKRAJ".Trim.ToUpper
-                                            Dokument_Haulm.PodNipKraj = Pol(i).Trim
+                                            Dokument_HaMag.PodNipKraj = Pol(i).Trim
                                         Case "TrN_PODNIPE".Trim.ToUpper
-                                            Dokument_Haulm.PodNipE = Pol(i).Trim
+                                            Dokument_HaMag.PodNipE = Pol(i).Trim
                                         Case "TrN_PODNAZWA1".Trim.ToUpper
-                                            Dokument_Haulm.PodNazwa1 = Pol(i).Trim
+                                            Dokument_HaMag.PodNazwa1 = Pol(i).Trim
 
                                         Case "TrN_MagZrdId".Trim.ToUpper
                                             Dim _Mag_Zrodlowy As CDNHlmn.MagazynClass = Sesja.CreateObject("CDN.Magazyny").Item("Mag_Symbol = '" & _Sql_Tekst(Pol(i).Trim) & "'")
-                                            Dokument_Haulm.MagazynZrodlowyID = _Mag_Zrodlowy.ID
+                                            Dokument_HaMag.MagazynZrodlowyID = _Mag_Zrodlowy.ID
 
                                         Case "TrN_Waluta".Trim.ToUpper
-                                            Dokument_Haulm.WalutaSymbol = Pol(i).Trim
+                                            Dokument_HaMag.WalutaSymbol = Pol(i).Trim
 
                                         Case "Kat_KodOgolny".Trim.ToUpper, "Kat_KodSzczegol".Trim.ToUpper
                                             Dim _Kategoria As CDNHeal.Kategoria = Nothing
@@ -551,12 +551,12 @@ PodmienEndImportu:
                                                 PlikOK = False
                                             End Try
                                             If Not IsNothing(_Kategoria) Then
-                                                Dokument_Haulm.Kategoria = _Kategoria
+                                                Dokument_HaMag.Kategoria = _Kategoria
                                             End If
 
-                                        Case "TRN_KATEGORIA".Trim.ToUpper : Dokument_Haulm.KategoriaOpis = Pol(i).Trim
-                                        Case "TRN_NUMEROBCY".Trim.ToUpper : Dokument_Haulm.NumerObcy = Pol(i).Trim
-                                        Case "TRN_OPIS".Trim.ToUpper : Dokument_Haulm.Uwagi = Pol(i).Trim
+                                        Case "TRN_KATEGORIA".Trim.ToUpper : Dokument_HaMag.KategoriaOpis = Pol(i).Trim
+                                        Case "TRN_NUMEROBCY".Trim.ToUpper : Dokument_HaMag.NumerObcy = Pol(i).Trim
+                                        Case "TRN_OPIS".Trim.ToUpper : Dokument_HaMag.Uwagi = Pol(i).Trim
 
                                         Case Else
 
@@ -581,7 +581,7 @@ PodmienEndImportu:
                             End If
                         Next
                         Sesja.Save()
-                        _writeFileLOG("Dodano dokument: " & Dokument_Haulm.NumerPelny)
+                        _writeFileLOG("Dodano dokument: " & Dokument_HaMag.NumerPelny)
                     End While
                 Catch ex As Exception
                     _writeFileLOG("Błąd!: " & ex.Message)
