@@ -212,7 +212,7 @@ Public Class Form_Fiskal
         Label_kolejne.Refresh()
     End Sub
 
-    Private Sub ToolStripButton1_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TSB_Wykonaj.Click
+    Private Sub TSB_Wykonaj_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TSB_Wykonaj.Click
         timer3_Tick(sender, e)
     End Sub
 
@@ -224,7 +224,7 @@ Public Class Form_Fiskal
 
     End Sub
 
-    Private Sub Form1_SizeChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.SizeChanged
+    Private Sub Form_Fiskal_SizeChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.SizeChanged
 
         ' Minimizing hides the window. The tray icon double-click brings it back.
         If Me.WindowState = FormWindowState.Minimized Then Me.Hide()
