@@ -111,7 +111,7 @@ Module GenerujDokumenty
 
         ' On Windows a three-letter extension pattern such as "*.csv" also matches longer
         ' extensions that start with csv.
-        Dim _Pliki_Dokumentow() As String = IO.Directory.GetFiles(JK_LastChar(JK_Rejestry.Rejestr_Odczytaj("Ścieżka do folderu dok zakupu", False), "\"), "*.csv")
+        Dim _Pliki_Dokumentow() As String = IO.Directory.GetFiles(JK_LastChar(JK_Rejestry.Rejestr_Odczytaj("Ścieżka do folderu dok zakupu", False).ToString, "\"), "*.csv")
 
         Dim PlikOK As Boolean = False
         Dim OneTekst As String
@@ -132,7 +132,7 @@ Module GenerujDokumenty
         ' part sets the column order. For example, "a;TrN_DataDok#b;POMIN#c;TrE_Ilosc" maps column
         ' 0 to the date, skips column 1 and maps column 2 to the quantity. An entry with no ";"
         ' throws and is silently left out, which shifts every later column one place left.
-        For Each Pole_mapowania In JK_Rejestry.Rejestr_Odczytaj("Mapowanie kolumn w pliku dok zakupu", False).Split("#")
+        For Each Pole_mapowania In JK_Rejestry.Rejestr_Odczytaj("Mapowanie kolumn w pliku dok zakupu", False).ToString.Split("#")
             Try
                 Argumenty = Pole_mapowania.Split(";")
                 PozycjaPlikuZPolem.Add({Argumenty(0), Argumenty(1)})
@@ -167,13 +167,13 @@ Module GenerujDokumenty
             End If
 
             My.Application.DoEvents()
-            Form_Fiskal.TSL_Status.Text = "Otwieram plik: " & _Plik_Dokumentu
+            Form_Fiskal.TSL_Status.Text = "Otwieram plik: " & _Plik_Dokumentu.ToString
             _writeFileLOG(Form_Fiskal.TSL_Status.Text)
             My.Application.DoEvents()
 
             ' The reader is closed before the copy and delete below. An open reader would keep the
             ' file locked.
-            Dim Fil As New System.IO.StreamReader(_Plik_Dokumentu)
+            Dim Fil As New System.IO.StreamReader(_Plik_Dokumentu.ToString)
             Dim Pol() As String
             Dim PolWiel() As String
             ' The first line is read and discarded as a header. An empty file logs a structure
@@ -203,23 +203,23 @@ Module GenerujDokumenty
                         Dokument_HaMag.TypDokumentu = 301
                         ' Only "NIE", ignoring case and surrounding spaces, gives 0. Anything else,
                         ' including an empty setting, gives 1.
-                        Dokument_HaMag.Bufor = IIf(JK_Rejestry.Rejestr_Odczytaj("FS/FZ do bufora", False).Trim.ToUpper = "NIE", 0, 1)
+                        Dokument_HaMag.Bufor = IIf(JK_Rejestry.Rejestr_Odczytaj("FS/FZ do bufora", False).ToString.Trim.ToUpper = "NIE", 0, 1)
                         ' The default contractor and payer codes are upper-cased before lookup. A
                         ' mapped TrN_PodID column replaces the contractor.
                         Dokument_HaMag.Podmiot =
-                            Sesja.CreateObject("CDN.Kontrahenci").Item("Knt_Kod = '" & _Sql_Tekst(JK_Rejestry.Rejestr_Odczytaj("Domyślny Kontrahent dla zakupu", False).Trim.ToUpper) & "'")
+                            Sesja.CreateObject("CDN.Kontrahenci").Item("Knt_Kod = '" & _Sql_Tekst(JK_Rejestry.Rejestr_Odczytaj("Domyślny Kontrahent dla zakupu", False).ToString.Trim.ToUpper) & "'")
 
                         Dokument_HaMag.Platnik =
-                            Sesja.CreateObject("CDN.Kontrahenci").Item("Knt_Kod = '" & _Sql_Tekst(JK_Rejestry.Rejestr_Odczytaj("Domyślny Płatnik dla zakupu", False).Trim.ToUpper) & "'")
+                            Sesja.CreateObject("CDN.Kontrahenci").Item("Knt_Kod = '" & _Sql_Tekst(JK_Rejestry.Rejestr_Odczytaj("Domyślny Płatnik dla zakupu", False).ToString.Trim.ToUpper) & "'")
 
 
                         ' The single element is filled from the settings first, so mapped TrE_ columns
                         ' only override these defaults. A non-numeric default quantity makes CDbl
                         ' throw and the whole file is logged as an error.
                         Element = Dokument_HaMag.Elementy.AddNew
-                        Element.TowarKod = JK_Rejestry.Rejestr_Odczytaj("Domyślna pozycja cennika dla zakupu", False).Trim
-                        Element.Ilosc = CDbl(JK_Rejestry.Rejestr_Odczytaj("Domyślna ilość dla zakupu", False).Replace(".", ","))
-                        Element.JM = JK_Rejestry.Rejestr_Odczytaj("Domyślna JM dla zakupu", False).Trim
+                        Element.TowarKod = JK_Rejestry.Rejestr_Odczytaj("Domyślna pozycja cennika dla zakupu", False).ToString.Trim
+                        Element.Ilosc = CDbl(JK_Rejestry.Rejestr_Odczytaj("Domyślna ilość dla zakupu", False).ToString.Replace(".", ","))
+                        Element.JM = JK_Rejestry.Rejestr_Odczytaj("Domyślna JM dla zakupu", False).ToString.Trim
 
                         ' Only the purchase import adds a delivery-feature entry to the element.
                         Element.CechyDlaDostawy.AddNew()
@@ -363,9 +363,9 @@ Module GenerujDokumenty
             ' The target name is the source name after the last backslash. An existing file of
             ' that name in the archive is overwritten. The copy runs before the delete, so a
             ' failed copy leaves the source file in place.
-            System.IO.File.Copy(_Plik_Dokumentu, JK_LastChar(JK_Rejestry.Rejestr_Odczytaj("Ścieżka do folderu dok zakupu wczytanych", False), "\") & Mid(_Plik_Dokumentu, InStrRev(_Plik_Dokumentu, "\") + 1), True)
+            System.IO.File.Copy(_Plik_Dokumentu.ToString, JK_LastChar(JK_Rejestry.Rejestr_Odczytaj("Ścieżka do folderu dok zakupu wczytanych", False).ToString, "\") & Mid(_Plik_Dokumentu.ToString, InStrRev(_Plik_Dokumentu.ToString, "\") + 1), True)
 
-            System.IO.File.Delete(_Plik_Dokumentu)
+            System.IO.File.Delete(_Plik_Dokumentu.ToString)
         Next
 PodmienEndImportu:
         Form_Fiskal.TSL_Status.Text = _Tmp
@@ -385,7 +385,7 @@ PodmienEndImportu:
         Form_Fiskal.TSL_Status.Text = "Importowanie faktur sprzedaży..."
         _writeFileLOG(Form_Fiskal.TSL_Status.Text)
 
-        Dim _Pliki_Dokumentow() As String = IO.Directory.GetFiles(JK_LastChar(JK_Rejestry.Rejestr_Odczytaj("Ścieżka do folderu dok sprzedaży", False), "\"), "*.csv")
+        Dim _Pliki_Dokumentow() As String = IO.Directory.GetFiles(JK_LastChar(JK_Rejestry.Rejestr_Odczytaj("Ścieżka do folderu dok sprzedaży", False).ToString, "\"), "*.csv")
 
         Dim PlikOK As Boolean = False
         Dim OneTekst As String
@@ -401,7 +401,7 @@ PodmienEndImportu:
         Dim WierszMapowania As String = ""
 
         Dim Argumenty() As String
-        For Each Pole_mapowania In JK_Rejestry.Rejestr_Odczytaj("Mapowanie kolumn w pliku dok sprzedaży", False).Split("#")
+        For Each Pole_mapowania In JK_Rejestry.Rejestr_Odczytaj("Mapowanie kolumn w pliku dok sprzedaży", False).ToString.Split("#")
             Try
                 Argumenty = Pole_mapowania.Split(";")
                 PozycjaPlikuZPolem.Add({Argumenty(0), Argumenty(1)})
@@ -434,11 +434,11 @@ PodmienEndImportu:
             End If
 
             My.Application.DoEvents()
-            Form_Fiskal.TSL_Status.Text = "Otwieram plik: " & _Plik_Dokumentu
+            Form_Fiskal.TSL_Status.Text = "Otwieram plik: " & _Plik_Dokumentu.ToString
             _writeFileLOG(Form_Fiskal.TSL_Status.Text)
             My.Application.DoEvents()
 
-            Dim Fil As New System.IO.StreamReader(_Plik_Dokumentu)
+            Dim Fil As New System.IO.StreamReader(_Plik_Dokumentu.ToString)
             Dim Pol() As String
             Dim PolWiel() As String
             OneTekst = Fil.ReadLine
@@ -460,17 +460,17 @@ PodmienEndImportu:
 
                         Dokument_HaMag.Rodzaj = 302000
                         Dokument_HaMag.TypDokumentu = 302
-                        Dokument_HaMag.Bufor = IIf(JK_Rejestry.Rejestr_Odczytaj("FS/FZ do bufora", False).Trim.ToUpper = "NIE", 0, 1)
+                        Dokument_HaMag.Bufor = IIf(JK_Rejestry.Rejestr_Odczytaj("FS/FZ do bufora", False).ToString.Trim.ToUpper = "NIE", 0, 1)
                         Dokument_HaMag.Podmiot =
-                            Sesja.CreateObject("CDN.Kontrahenci").Item("Knt_Kod = '" & _Sql_Tekst(JK_Rejestry.Rejestr_Odczytaj("Domyślny Kontrahent dla sprzedaży", False).Trim.ToUpper) & "'")
+                            Sesja.CreateObject("CDN.Kontrahenci").Item("Knt_Kod = '" & _Sql_Tekst(JK_Rejestry.Rejestr_Odczytaj("Domyślny Kontrahent dla sprzedaży", False).ToString.Trim.ToUpper) & "'")
                         Dokument_HaMag.Platnik =
-                            Sesja.CreateObject("CDN.Kontrahenci").Item("Knt_Kod = '" & _Sql_Tekst(JK_Rejestry.Rejestr_Odczytaj("Domyślny Płatnik dla sprzedaży", False).Trim.ToUpper) & "'")
+                            Sesja.CreateObject("CDN.Kontrahenci").Item("Knt_Kod = '" & _Sql_Tekst(JK_Rejestry.Rejestr_Odczytaj("Domyślny Płatnik dla sprzedaży", False).ToString.Trim.ToUpper) & "'")
 
 
                         Element = Dokument_HaMag.Elementy.AddNew
-                        Element.TowarKod = JK_Rejestry.Rejestr_Odczytaj("Domyślna pozycja cennika dla sprzedaży", False).Trim
-                        Element.Ilosc = CDbl(JK_Rejestry.Rejestr_Odczytaj("Domyślna ilość dla sprzedaży", False).Replace(".", ","))
-                        Element.JM = JK_Rejestry.Rejestr_Odczytaj("Domyślna JM dla sprzedaży", False).Trim
+                        Element.TowarKod = JK_Rejestry.Rejestr_Odczytaj("Domyślna pozycja cennika dla sprzedaży", False).ToString.Trim
+                        Element.Ilosc = CDbl(JK_Rejestry.Rejestr_Odczytaj("Domyślna ilość dla sprzedaży", False).ToString.Replace(".", ","))
+                        Element.JM = JK_Rejestry.Rejestr_Odczytaj("Domyślna JM dla sprzedaży", False).ToString.Trim
 
                         Pol = OneTekst.Split(Separator)
 
@@ -590,9 +590,9 @@ PodmienEndImportu:
 
             Fil.Close()
 
-            System.IO.File.Copy(_Plik_Dokumentu, JK_LastChar(JK_Rejestry.Rejestr_Odczytaj("Ścieżka do folderu dok sprzedaży wczytanych", False), "\") & Mid(_Plik_Dokumentu, InStrRev(_Plik_Dokumentu, "\") + 1), True)
+            System.IO.File.Copy(_Plik_Dokumentu.ToString, JK_LastChar(JK_Rejestry.Rejestr_Odczytaj("Ścieżka do folderu dok sprzedaży wczytanych", False).ToString, "\") & Mid(_Plik_Dokumentu.ToString, InStrRev(_Plik_Dokumentu.ToString, "\") + 1), True)
 
-            System.IO.File.Delete(_Plik_Dokumentu)
+            System.IO.File.Delete(_Plik_Dokumentu.ToString)
         Next
 PodmienEndImportu:
         Form_Fiskal.TSL_Status.Text = _Tmp
@@ -641,7 +641,7 @@ PodmienEndImportu:
     ''' including callers that are inside their own catch blocks.
     ''' </summary>
     Public Sub _writeFileLOG(ByVal _par As String)
-        writeFileLOG = New IO.StreamWriter(JK_LastChar(JK_Rejestry.Rejestr_Odczytaj("Ścieżka do folderu LOG", False), "\") & Format(Now, "yyyy_MM_dd") & ".log", True)
+        writeFileLOG = New IO.StreamWriter(JK_LastChar(JK_Rejestry.Rejestr_Odczytaj("Ścieżka do folderu LOG", False).ToString, "\") & Format(Now, "yyyy_MM_dd") & ".log", True)
         writeFileLOG.WriteLine(Format(Now, "yyyy-MM-dd HH:mm:ss:fff") & " ; " & _par)
         writeFileLOG.Flush()
         writeFileLOG.Close()
